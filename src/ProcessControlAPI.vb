@@ -285,9 +285,9 @@ Public Class ProcessControlAPI
         requestStream.Close()
 
 
-        Dim responseReader As New IO.StreamReader(request.GetResponse().GetResponseStream)
-
-        Return responseReader.ReadToEnd
+        Using responseReader As New IO.StreamReader(request.GetResponse().GetResponseStream)
+            Return responseReader.ReadToEnd
+        End Using
     End Function
 
 
