@@ -1,0 +1,55 @@
+''' <summary>Jobs 1-4: the data-service calls and their queue, through ProcessControlAPI as a host creates it.</summary>
+Public Class DataServiceCallTests
+    Private Const ProjectId As String = "7"
+
+    <Fact>
+    Public Sub AllocatesOneColourBoxBarcodePerProductAndRefusesAWrongPassword()
+        Dim api = NewApi()
+        Dim first = NewBarcode()
+        Dim firstBox = api.API_AllocationBarCode(first, ProjectId).Mars_ColorBox_BarCode
+        Dim secondBox = api.API_AllocationBarCode(NewBarcode(), ProjectId).Mars_ColorBox_BarCode
+
+        Assert.False(String.IsNullOrEmpty(firstBox))
+        Assert.NotEqual(firstBox, secondBox)
+        Assert.Equal(firstBox, api.API_AllocationBarCode(first, ProjectId).Mars_ColorBox_BarCode)
+        Assert.Null(api.API_AllocationBarCode(NewBarcode(), ProjectId, pwd:="wrong"))
+    End Sub
+
+    <Fact>
+    Public Sub RecordsAColumnThatReadsBackAndGivesNothingForAnUnknownBarcode()
+        Dim api = NewApi()
+        Dim sn = NewBarcode()
+        Dim written = api.API_Combind_Sn_Info("Barcode", ProjectId, New Dictionary(Of String, String) From {{"Barcode", sn}, {"Mars_UnitWeigth", "1.25"}})
+
+        Assert.Equal("1.25", written.data("Mars_UnitWeigth"))
+        Assert.Equal("1.25", api.API_Get_Sn_Info(sn, ProjectId).data("Mars_UnitWeigth"))
+        Assert.Null(api.API_Get_Sn_Info(NewBarcode(), ProjectId))
+    End Sub
+
+    <Fact>
+    Public Sub QueuedCallsRunOnTheBackgroundThreadAndLandWithTheirResults()
+        Dim api = NewApi()
+        Dim sn = NewBarcode()
+        Dim allocationId = api.API_Queue_AllocationBarCode(sn, ProjectId)
+        Dim combindId = api.API_Queue_Combind_Sn_Info("Barcode", ProjectId, New Dictionary(Of String, String) From {{"Barcode", sn}, {"Label_Print_Cnt", "2"}})
+        Dim getId = api.API_Queue_Get_Sn_Info(sn, ProjectId)
+
+        Assert.Equal({1, 2, 3}, {allocationId, combindId, getId})
+        Dim allocated = CType(WaitForNode(api, Function(n) n.g_QueueID = allocationId).g_ResultObject, AllocationAPI)
+        Assert.False(String.IsNullOrEmpty(allocated.Mars_ColorBox_BarCode))
+        Assert.Equal("2", CType(WaitForNode(api, Function(n) n.g_QueueID = combindId).g_ResultObject, CombindSnInfo).data("Label_Print_Cnt"))
+        Dim read = CType(WaitForNode(api, Function(n) n.g_QueueID = getId).g_ResultObject, CombindSnInfo)
+        Assert.Equal(allocated.Mars_ColorBox_BarCode, read.data("Mars_ColorBox_BarCode"))
+    End Sub
+
+    <Fact>
+    Public Sub AnUnreachableServiceShowsTheNetworkErrorAndGivesNothing()
+        Dim api = NewApi()
+        WebRequest.DefaultWebProxy = New WebProxy($"http://127.0.0.1:{FreePort()}")
+        Dim result As Object = "not called"
+        Dim messages = MessagesOf(Sub() result = api.API_Get_Sn_Info(NewBarcode(), ProjectId))
+
+        Assert.Null(result)
+        Assert.StartsWith("网络API调用错误", Assert.Single(messages))
+    End Sub
+End Class
