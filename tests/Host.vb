@@ -41,17 +41,15 @@ Public Module Host
     End Function
 
     Public Function NewBarcode() As String
-        Return $"SN{Interlocked.Increment(_barcodeCount):D4}-{Guid.NewGuid().ToString("N").Substring(0, 6)}"
+        Return $"SN{Interlocked.Increment(_barcodeCount):D6}"
     End Function
 
-    ''' <summary>Waits until the background thread has put the queue node of that id into g_API_Queue_ResultList.</summary>
+    ''' <summary>Waits until the background thread has put a queue node that isDone picks into g_API_Queue_ResultList.</summary>
     Public Function WaitForNode(ByVal api As ProcessControlAPI, ByVal isDone As Func(Of QueueNode, Boolean)) As QueueNode
         Dim deadline = DateTime.Now.AddSeconds(20)
         While DateTime.Now < deadline
-            SyncLock api.g_API_Queue_ResultList
-                Dim node = api.g_API_Queue_ResultList.ToArray().FirstOrDefault(isDone)
-                If node IsNot Nothing Then Return node
-            End SyncLock
+            Dim node = api.g_API_Queue_ResultList.ToArray().FirstOrDefault(isDone)
+            If node IsNot Nothing Then Return node
             Thread.Sleep(20)
         End While
         Return Nothing
