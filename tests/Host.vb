@@ -5,7 +5,7 @@
 ''' starts the data-service stand-in on a loopback port and points the library's URLs at it.
 ''' </summary>
 Public Module Host
-    Public ReadOnly StationNames As String() = {"T1", "T2", "T3", "T4", "T5", "T6", "P1", "P2", "P3", "P4", "P5", "P6"}
+    Private ReadOnly StationNames As String() = {"T1", "T2", "T3", "T4", "T5", "T6", "P1", "P2", "P3", "P4", "P5", "P6"}
     Public ReadOnly Project As Project.ProjectInfo = SetUpProject()
     Public ReadOnly ServicePort As Integer = StartDataService()
     Private _barcodeCount As Integer = 0
@@ -31,10 +31,10 @@ Public Module Host
         probe.Stop()
     End Function
 
-    ''' <summary>A ProcessControlAPI as the host creates it, for an application at the station of that order.</summary>
-    Public Function NewApi(Optional ByVal stationOrder As Integer = 4) As ProcessControlAPI
+    ''' <summary>A ProcessControlAPI as the host creates it, for an application at station T4.</summary>
+    Public Function NewApi() As ProcessControlAPI
         WebRequest.DefaultWebProxy = New WebProxy($"http://127.0.0.1:{ServicePort}")
-        Dim app As New UtsAppForm With {.ProcessStation = Project.Station(stationOrder - 1)}
+        Dim app As New UtsAppForm With {.ProcessStation = Project.Station(3)}
         app.Account.UserId = "1"
         app.Account.UserName = "operator"
         Return New ProcessControlAPI(app)
@@ -69,9 +69,7 @@ Public Module Host
                     Try
                         For Each box In Application.OpenForms.Cast(Of Form).ToArray()
                             If box.GetType().Name = "MessageBoxForm" AndAlso box.IsHandleCreated AndAlso closed.Add(box) Then
-                                SyncLock texts
-                                    texts.Add(CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)))
-                                End SyncLock
+                                texts.Add(CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)))
                                 box.BeginInvoke(New MethodInvoker(AddressOf box.Close))
                             End If
                         Next
