@@ -1,6 +1,6 @@
 ''' <summary>Jobs 1-4: the data-service calls and their queue, through ProcessControlAPI as a host creates it.</summary>
 Public Class DataServiceCallTests
-    Private Const ProjectId As String = "7"
+    Private ReadOnly ProjectId As String = Host.Project.Index.ToString()
 
     <Fact>
     Public Sub AllocatesOneColourBoxBarcodePerProductAndRefusesAWrongPassword()

@@ -1,6 +1,6 @@
 ''' <summary>Jobs 5-7: station results and the station checks, with descriptions from the host's project.</summary>
 Public Class StationCheckTests
-    Private Const ProjectId As String = "7"
+    Private ReadOnly ProjectId As String = Host.Project.Index.ToString()
     Private ReadOnly _api As ProcessControlAPI = NewApi()
 
     ''' <summary>A product whose row holds these columns, given as name, value, name, value...</summary>
