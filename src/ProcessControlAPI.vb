@@ -285,7 +285,7 @@ Public Class ProcessControlAPI
         requestStream.Close()
 
 
-        Using responseReader As New IO.StreamReader(request.GetResponse().GetResponseStream)
+        Using response As Net.WebResponse = request.GetResponse(), responseReader As New IO.StreamReader(response.GetResponseStream)
             Return responseReader.ReadToEnd
         End Using
     End Function
