@@ -6,6 +6,7 @@ Public Class ProcessControlAPI
     Public g_API_Queue_List As Queue
     Public g_API_Queue_ResultList As List(Of QueueNode)
     Private g_API_index As Integer = 0
+    Private g_ThreadClosing As Boolean = False
 
     Private _utsApp As UTS_Core.UTSModule.UtsAppForm
     Private g_Thread As Thread
@@ -17,7 +18,7 @@ Public Class ProcessControlAPI
 
     Public Sub New(ByVal utsApp As UTS_Core.UTSModule.UtsAppForm)
         _utsApp = utsApp
-        g_API_Queue_List = New Queue
+        g_API_Queue_List = Queue.Synchronized(New Queue)
         g_API_Queue_ResultList = New List(Of QueueNode)
         g_Thread = New Thread(AddressOf APIRuning)
 
@@ -30,19 +31,21 @@ Public Class ProcessControlAPI
     ''' <remarks></remarks>
     Public Sub IsOprnThread(ByVal Isopen As Boolean)
         If Isopen Then
-            If g_Thread.IsAlive = True Then
-                Exit Sub
-            Else
-                Try
-                    g_Thread.Abort()
+            SyncLock g_API_Queue_List.SyncRoot
+                If g_Thread.IsAlive = True AndAlso Not g_ThreadClosing Then
+                    Exit Sub
+                Else
+                    Try
+                        g_Thread.Abort()
+                        g_ThreadClosing = False
+                        g_Thread = New Thread(AddressOf APIRuning)
+                        g_Thread.Start()
+                    Catch ex As Exception
 
-                    g_Thread = New Thread(AddressOf APIRuning)
-                    g_Thread.Start()
-                Catch ex As Exception
+                    End Try
 
-                End Try
-
-            End If
+                End If
+            End SyncLock
         Else
             If IsNothing(g_Thread) = True Then Exit Sub
             g_Thread.Abort()
@@ -52,7 +55,11 @@ Public Class ProcessControlAPI
     Public Sub APIRuning()
         System.Console.WriteLine($"{DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss.fff")}:线程开始{vbCrLf}")
 
-        While g_API_Queue_List.Count > 0
+        While True
+            SyncLock g_API_Queue_List.SyncRoot
+                g_ThreadClosing = g_API_Queue_List.Count = 0
+                If g_ThreadClosing Then Exit While
+            End SyncLock
             Dim node As QueueNode = g_API_Queue_List.Dequeue
             System.Console.WriteLine($"{DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss.fff")}:对列处理中 id:{node.g_QueueID}{vbCrLf}")
             Select Case node.g_QueueType

@@ -43,6 +43,40 @@ Public Class DataServiceCallTests
     End Sub
 
     <Fact>
+    Public Sub ACallQueuedWhileTheThreadClosesStillRuns()
+        Dim api = NewApi()
+        Dim sn = NewBarcode()
+        Dim gate As New ClosingGate
+        Dim consoleOut = Console.Out
+        Console.SetOut(gate)
+        Try
+            api.API_Queue_AllocationBarCode(sn, ProjectId)
+            Assert.True(gate.Reached.Wait(20000))
+            Dim getId = api.API_Queue_Get_Sn_Info(sn, ProjectId)
+            gate.Release.Set()
+            Assert.NotNull(WaitForNode(api, Function(n) n.g_QueueID = getId))
+        Finally
+            Console.SetOut(consoleOut)
+        End Try
+    End Sub
+
+    ''' <summary>Holds the first background thread that starts after it is set as Console.Out at its closing line, until Release.</summary>
+    Private Class ClosingGate
+        Inherits IO.StringWriter
+        Public ReadOnly Reached As New ManualResetEventSlim
+        Public ReadOnly Release As New ManualResetEventSlim
+        Private _worker As Thread
+
+        Public Overrides Sub WriteLine(ByVal value As String)
+            If value.Contains("线程开始") Then Interlocked.CompareExchange(_worker, Thread.CurrentThread, Nothing)
+            If value.Contains("线程关闭") AndAlso Thread.CurrentThread Is _worker AndAlso Not Reached.IsSet Then
+                Reached.Set()
+                Release.Wait()
+            End If
+        End Sub
+    End Class
+
+    <Fact>
     Public Sub AnUnreachableServiceShowsTheNetworkErrorAndGivesNothing()
         Dim api = NewApi()
         WebRequest.DefaultWebProxy = New WebProxy($"http://127.0.0.1:{FreePort()}")
