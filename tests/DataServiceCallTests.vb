@@ -69,7 +69,7 @@ Public Class DataServiceCallTests
 
         Public Overrides Sub WriteLine(ByVal value As String)
             If value.Contains("线程开始") Then Interlocked.CompareExchange(_worker, Thread.CurrentThread, Nothing)
-            If value.Contains("线程关闭") AndAlso Thread.CurrentThread Is _worker AndAlso Not Reached.IsSet Then
+            If value.Contains("线程关闭") AndAlso Thread.CurrentThread Is _worker Then
                 Reached.Set()
                 Release.Wait()
             End If
