@@ -63,11 +63,11 @@ Public Class ProcessControlAPI
             Dim node As QueueNode = g_API_Queue_List.Dequeue
             System.Console.WriteLine($"{DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss.fff")}:对列处理中 id:{node.g_QueueID}{vbCrLf}")
             Select Case node.g_QueueType
-                Case 0
+                Case API_Type.Allocation
                     node.g_ResultObject = API_AllocationBarCode(node.g_Queuekey, node.g_QueueProjectID, node.G_dbname, node.g_pwd)
-                Case 1
+                Case API_Type.CombindSnInfo
                     node.g_ResultObject = API_Combind_Sn_Info(node.g_Queuekey, node.g_QueueProjectID, node.g_QueueDic, node.G_dbname, node.g_pwd)
-                Case 2
+                Case API_Type.GetSnInfo
                     node.g_ResultObject = API_Get_Sn_Info(node.g_Queuekey, node.g_QueueProjectID, node.G_dbname, node.g_pwd)
             End Select
             System.Console.WriteLine($"{DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss.fff")}:对列已回复 id:{node.g_QueueID}{vbCrLf}")
@@ -130,7 +130,7 @@ Public Class ProcessControlAPI
         Dim qnode As New QueueNode
 
         qnode.g_QueueID = AutoIncrement()
-        qnode.g_QueueType = 0
+        qnode.g_QueueType = API_Type.Allocation
         qnode.g_QueueProjectID = ProjectID
         qnode.g_Queuekey = snCode
         qnode.G_dbname = dbName
@@ -193,7 +193,7 @@ Public Class ProcessControlAPI
         Dim qnode As New QueueNode
 
         qnode.g_QueueID = AutoIncrement()
-        qnode.g_QueueType = 1
+        qnode.g_QueueType = API_Type.CombindSnInfo
         qnode.g_QueueProjectID = ProjectID
         qnode.g_Queuekey = ColumnName
         qnode.g_QueueDic = dic
@@ -252,7 +252,7 @@ Public Class ProcessControlAPI
         Dim qnode As New QueueNode
 
         qnode.g_QueueID = AutoIncrement()
-        qnode.g_QueueType = 2
+        qnode.g_QueueType = API_Type.GetSnInfo
         qnode.g_QueueProjectID = ProjectID
         qnode.g_Queuekey = ColumnVal
         qnode.G_dbname = dbName
