@@ -1004,7 +1004,7 @@ Public Class ProcessControlAPI
         Else
             For i = 1 To stationId - 1
                 If Not (rtnstr.data.ContainsKey($"RESULT{i}") AndAlso Not String.IsNullOrEmpty(rtnstr.data($"RESULT{i}"))) OrElse rtnstr.data($"RESULT{i}").Equals("0") Then
-                    resultstr = resultstr & CboProject_SelectedIndexChanged1(i)
+                    resultstr = resultstr & StationNotTestedText(i)
                     rtnflag = False
                 End If
             Next
@@ -1146,7 +1146,7 @@ Public Class ProcessControlAPI
                 Dim i = stationId - 1 '检查前面一站位
                 If Not (rtnstr.data.ContainsKey($"RESULT{i}") AndAlso Not String.IsNullOrEmpty(rtnstr.data($"RESULT{i}"))) OrElse rtnstr.data($"RESULT{i}").Equals("0") Then
 
-                    resultstr &= CboProject_SelectedIndexChanged1(i)
+                    resultstr &= StationNotTestedText(i)
                     MsgBox($"{resultstr}")
                     Return False
                 End If
@@ -1182,7 +1182,7 @@ Public Class ProcessControlAPI
     End Function
 
 
-    Private Function CboProject_SelectedIndexChanged1(ByVal thestationid As Integer) As String
+    Private Function StationNotTestedText(ByVal thestationid As Integer) As String
 
         Dim objproject As New UTS_Core.UTSModule.Project.ProjectInfo(_utsApp.Account.UserId, _utsApp.Account.UserName, _utsApp.ProcessStation.ParentProject.Name, UTS_Core.UTSModule.Project.ProjectInfo.InitializeModeEnum.Mode_All)
         If IsNothing(objproject) Then
