@@ -166,7 +166,7 @@ Public Class ProcessControlAPI
         If apijson = Nothing Then
             Return Nothing
         Else
-            Dim apiobj As New CombindSnInfo
+            Dim apiobj As CombindSnInfo = Nothing
             Try
                 apiobj = JsonConvert.DeserializeObject(Of CombindSnInfo)(apijson)
                 If apiobj.State.ToLower.Equals("true") Then
@@ -225,7 +225,7 @@ Public Class ProcessControlAPI
             Return Nothing
         End Try
 
-        Dim apiobj As New CombindSnInfo
+        Dim apiobj As CombindSnInfo = Nothing
         Try
             apiobj = JsonConvert.DeserializeObject(Of CombindSnInfo)(apijson)
             If apiobj.State.ToLower.Equals("true") Then
@@ -1010,7 +1010,7 @@ Public Class ProcessControlAPI
             Next
 
             If Not String.IsNullOrEmpty(resultstr) Then
-                MsgBox($"{resultstr}")
+                MsgBox(resultstr)
             End If
             Return rtnflag
         End If
@@ -1130,8 +1130,6 @@ Public Class ProcessControlAPI
     ''' <remarks></remarks>
     Public Function IsFrontStation(ByVal stationId As Integer, ByVal macstr As String) As Boolean
 
-        Dim rtnflag As Boolean = True
-        Dim resultstr As String = ""
         Dim rtnstr = API_Get_Sn_Info(macstr, _utsApp.ProcessStation.ParentProject.Index.ToString)
 
         '检测前面一站位
@@ -1146,11 +1144,10 @@ Public Class ProcessControlAPI
                 Dim i = stationId - 1 '检查前面一站位
                 If Not (rtnstr.data.ContainsKey($"RESULT{i}") AndAlso Not String.IsNullOrEmpty(rtnstr.data($"RESULT{i}"))) OrElse rtnstr.data($"RESULT{i}").Equals("0") Then
 
-                    resultstr &= StationNotTestedText(i)
-                    MsgBox($"{resultstr}")
+                    MsgBox(StationNotTestedText(i))
                     Return False
                 End If
-                Return rtnflag
+                Return True
             End If
         End If
 
