@@ -1,4 +1,4 @@
-''' <summary>Jobs 1-4: the data-service calls and their queue, through ProcessControlAPI as a host creates it.</summary>
+''' <summary>The data-service calls and their queue, through ProcessControlAPI as a host creates it.</summary>
 Public Class DataServiceCallTests
     Private ReadOnly ProjectId As String = Host.Project.Index.ToString()
 

@@ -1,4 +1,4 @@
-''' <summary>Jobs 5-7: station results and the station checks, with descriptions from the host's project.</summary>
+''' <summary>Station results and the station checks, with descriptions from the host's project.</summary>
 Public Class StationCheckTests
     Private ReadOnly ProjectId As String = Host.Project.Index.ToString()
     Private ReadOnly _api As ProcessControlAPI = NewApi()
